@@ -71,7 +71,7 @@ Module cuscom
     ''' Returns field TokeNUM (1-based), or the field count as a string when TokeNUM is 0. Empty
     ''' data gives 0. Data without toke gives the whole text for a field request and 1 for a count.
     ''' </summary>
-    Function getoke(ByRef data As String, ByRef toke As String, ByRef TokeNUM) As Object
+    Function getoke(ByRef data As String, ByRef toke As String, ByRef TokeNUM As Object) As Object
         On Error Resume Next
         Dim parts As String()
         If data = "" Then
@@ -110,7 +110,7 @@ GoTo a0
         Err.Clear()
     End Function
 
-    Function getoke2(ByRef data As String, ByRef toke As String, ByRef TokeNUM, Optional ByRef new1 As Boolean = False) As Object
+    Function getoke2(ByRef data As String, ByRef toke As String, ByRef TokeNUM As Object, Optional ByRef new1 As Boolean = False) As Object
         On Error Resume Next
         ' parts persists between calls. With new1 False the field is read from the previous call's
         ' split, so the first call for a new data string must pass new1 True. The count path also
@@ -470,15 +470,15 @@ nxt:
         Dim i As Short
         ' 25 one-character zeros and 24 separators make 49 characters, so a shorter section cannot
         ' hold all fields and is replaced with zeros. The other two sections are kept.
-        If getoke(IGraph, vbTab, 1) = 0 Or getoke(IGraph, vbTab, 1) = "" Or Len(getoke(IGraph, vbTab, 1)) < 49 Then
+        If getoke(IGraph, vbTab, 1) = "0" OrElse getoke(IGraph, vbTab, 1) = "" OrElse Len(getoke(IGraph, vbTab, 1)) < 49 Then
             Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
             IGraph = mrng & vbTab & getoke(IGraph, vbTab, 2) & vbTab & getoke(IGraph, vbTab, 3)
         End If
-        If getoke(IGraph, vbTab, 2) = 0 Or getoke(IGraph, vbTab, 2) = "" Or Len(getoke(IGraph, vbTab, 2)) < 49 Then
+        If getoke(IGraph, vbTab, 2) = "0" OrElse getoke(IGraph, vbTab, 2) = "" OrElse Len(getoke(IGraph, vbTab, 2)) < 49 Then
             Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
             IGraph = getoke(IGraph, vbTab, 1) & vbTab & mrng & vbTab & getoke(IGraph, vbTab, 3)
         End If
-        If getoke(IGraph, vbTab, 3) = 0 Or getoke(IGraph, vbTab, 3) = "" Or Len(getoke(IGraph, vbTab, 3)) < 49 Then
+        If getoke(IGraph, vbTab, 3) = "0" OrElse getoke(IGraph, vbTab, 3) = "" OrElse Len(getoke(IGraph, vbTab, 3)) < 49 Then
             Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
             IGraph = getoke(IGraph, vbTab, 1) & vbTab & getoke(IGraph, vbTab, 2) & vbTab & mrng
         End If
@@ -610,7 +610,7 @@ il1:
         IsOdd = IIf((lngNumber Mod 2 = 0), False, True)
     End Function
 
-    Function ValidIP(ByRef tbox, ByRef KeyAscii As Short)
+    Function ValidIP(ByRef tbox As Object, ByRef KeyAscii As Short)
 
         Dim partCount, blockCount As Object, Bob As String
         If KeyAscii = 8 Then 'pressed backspace
@@ -670,12 +670,13 @@ il1:
     End Function
     Function Cmbook(ByRef Timevar As String, ByRef timetype As Short, ByRef DbType As String)
         Dim btime As String
+        On Error Resume Next
         Err.Clear()
         DbType = UCase(DbType)
         If InStr(DbType, "MSDASQL") > 0 Then
             DbType = "MYSQL"
         End If
-        If InStr(DbType, "Microsoft.Jet") > 0 Then
+        If InStr(DbType, "MICROSOFT.JET") > 0 Then
 
             DbType = "MSACCSESS"
 
@@ -690,7 +691,7 @@ il1:
             If DbType = "MYSQL" Then
 
                 ' MySQL dates are built as year-month-day without zero padding.
-                Maconat = Year(btime) & "-" & Month(btime) & "-" & Day(Timevar)
+                Maconat = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(Timevar)
                 Return Maconat
 
             End If
@@ -700,7 +701,7 @@ il1:
         End If
         If timetype = 1 Then
             If DbType = "MYSQL" Then
-                Maconat = Year(btime) & "-" & Month(btime) & "-" & Day(btime)
+                Maconat = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(btime)
                 ' The AM/PM handling assumes the current culture prints times with an AM or PM
                 ' suffix. PM hours get 12 added, with 24 turned back to 12, and below this 12 AM
                 ' becomes 00.
