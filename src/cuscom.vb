@@ -486,7 +486,8 @@ nxt:
 
         For i = 1 To 3
             Dim newstring As String
-            newstring = reptoke(getoke(IGraph, vbTab, i), vbVerticalTab, Hour(TimeOfDay()), getoke(getoke(IGraph, vbTab, i), vbVerticalTab, Hour(TimeOfDay())) + xTimes)
+            ' The hour after midnight, hour 0, is counted in field 24.
+            newstring = reptoke(getoke(IGraph, vbTab, i), vbVerticalTab, IIf(Hour(TimeOfDay()) = 0, 24, Hour(TimeOfDay())), getoke(getoke(IGraph, vbTab, i), vbVerticalTab, IIf(Hour(TimeOfDay()) = 0, 24, Hour(TimeOfDay()))) + xTimes)
             newstring = reptoke(IGraph, vbTab, i, newstring)
             ' Field 25 is read from the text rebuilt in the previous step so the hourly update is
             ' kept.
@@ -628,7 +629,7 @@ il1:
                 Exit Function
 
             Else
-                If Mid(tbox.Text, Len(tbox.Text)) <> "." Then
+                If Right(tbox.Text, 1) <> "." Then
                     ValidIP = True
                 Else
                     ValidIP = False
@@ -826,14 +827,14 @@ il1:
             End If
             i = i + 1
         End While
-        ' If Program Files (x86) exists on the ProgramFiles drive the result is x32, otherwise
-        ' x64.
+        ' If Program Files (x86) exists on the ProgramFiles drive the result is x64, otherwise
+        ' x32.
         If Len(Dir(getoke(addd, ":", 1) & ":\Program Files (x86)", vbDirectory)) > 0 Then
-            checkBitInstalled = Bitversion.x32
-            Bits = Bitversion.x32
-        Else
             checkBitInstalled = Bitversion.x64
             Bits = Bitversion.x64
+        Else
+            checkBitInstalled = Bitversion.x32
+            Bits = Bitversion.x32
         End If
         intialized = 1
         Err.Clear()

@@ -84,6 +84,7 @@ Public Class CuscomTests
         Assert.True(accepts("1.2.3", 46))
         Assert.False(accepts("1.2.3.4", 46))
         Assert.False(accepts("1.", 46))
+        Assert.True(accepts("", 46))
         Assert.False(accepts("1", 65))
         Assert.True(accepts("1.", 8))
     End Sub
@@ -210,7 +211,7 @@ Public Class CuscomTests
 
     <Fact>
     Public Sub SalesGraphAddsToTheHourAndTheTotal()
-        Dim hourNow As Integer = Hour(TimeOfDay())
+        Dim hourNow As Integer = IIf(Hour(TimeOfDay()) = 0, 24, Hour(TimeOfDay()))
         Dim section = Function(count As String, total As String) String.Join(vbVerticalTab, Enumerable.Range(1, 24).Select(Function(field) If(field = hourNow, count, "0"))) & vbVerticalTab & total
         Dim first As String = Agraph("", "12.50", 2)
         Assert.Equal(String.Join(vbTab, Enumerable.Repeat(section("2", "12.50"), 3)), first)
@@ -224,7 +225,7 @@ Public Class CuscomTests
     End Sub
 
     <Fact>
-    Public Sub InstalledBitnessIsX64WithoutProgramFilesX86()
-        Assert.Equal(Bitversion.x64, checkBitInstalled())
+    Public Sub InstalledBitnessIsX32WithoutProgramFilesX86()
+        Assert.Equal(Bitversion.x32, checkBitInstalled())
     End Sub
 End Class
