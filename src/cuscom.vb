@@ -484,10 +484,12 @@ nxt:
         End If
 
 
+        ' The hour after midnight, hour 0, is counted in field 24.
+        Dim hourField As Short = Hour(TimeOfDay())
+        If hourField = 0 Then hourField = 24
         For i = 1 To 3
             Dim newstring As String
-            ' The hour after midnight, hour 0, is counted in field 24.
-            newstring = reptoke(getoke(IGraph, vbTab, i), vbVerticalTab, IIf(Hour(TimeOfDay()) = 0, 24, Hour(TimeOfDay())), getoke(getoke(IGraph, vbTab, i), vbVerticalTab, IIf(Hour(TimeOfDay()) = 0, 24, Hour(TimeOfDay()))) + xTimes)
+            newstring = reptoke(getoke(IGraph, vbTab, i), vbVerticalTab, hourField, getoke(getoke(IGraph, vbTab, i), vbVerticalTab, hourField) + xTimes)
             newstring = reptoke(IGraph, vbTab, i, newstring)
             ' Field 25 is read from the text rebuilt in the previous step so the hourly update is
             ' kept.
