@@ -272,31 +272,31 @@ nxt:
     ''' returns "". Example: deltoke("a,b,c", ",", 2) gives "a,c".
     ''' </summary>
     Function deltoke(ByRef data As String, ByRef toke As String, ByRef TokeNumber As Short)
-        Dim newstr, i As Integer
+        Dim fieldIndex, i As Integer
         Select Case TokeNumber
             Case 0
                 Return (data)
             Case Else
                 Dim dstr As String() = Split(data, toke, , vbTextCompare)
-                Dim array As Integer = UBound(dstr)
-                Select Case array
+                Dim lastIndex As Integer = UBound(dstr)
+                Select Case lastIndex
                     Case TokeNumber - 1
                         Select Case TokeNumber - 1
                             Case 0
                                 Return ("")
                         End Select
                 end select
-                if TokeNumber - 1 > array then
+                if TokeNumber - 1 > lastIndex then
                     Return (data)
                 end if
-                Dim j(array - 1) As String
-                For newstr = 0 To array
-                    If newstr <> TokeNumber - 1 Then
-                        j(i) = dstr(newstr)
+                Dim kept(lastIndex - 1) As String
+                For fieldIndex = 0 To lastIndex
+                    If fieldIndex <> TokeNumber - 1 Then
+                        kept(i) = dstr(fieldIndex)
                         i = i + 1
                     End If
                 Next
-                Return Join(j, toke)
+                Return Join(kept, toke)
 
 
         End Select
@@ -445,12 +445,12 @@ nxt:
     End Function
     Function FormatPhone2(ByRef PhoneNumber As String)
         Dim x, y As Short
-        Dim StringArray As String
+        Dim spaced As String
         y = Len(PhoneNumber)
         For x = 1 To y
-            StringArray = StringArray & Mid(PhoneNumber, x, 1) & " "
+            spaced = spaced & Mid(PhoneNumber, x, 1) & " "
         Next
-        Return StringArray
+        Return spaced
 
     End Function
     Function RemoveMulti(ByRef listbox)
@@ -471,16 +471,16 @@ nxt:
         ' 25 one-character zeros and 24 separators make 49 characters, so a shorter section cannot
         ' hold all fields and is replaced with zeros. The other two sections are kept.
         If getoke(IGraph, vbTab, 1) = "0" OrElse getoke(IGraph, vbTab, 1) = "" OrElse Len(getoke(IGraph, vbTab, 1)) < 49 Then
-            Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
-            IGraph = mrng & vbTab & getoke(IGraph, vbTab, 2) & vbTab & getoke(IGraph, vbTab, 3)
+            Dim zeros As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
+            IGraph = zeros & vbTab & getoke(IGraph, vbTab, 2) & vbTab & getoke(IGraph, vbTab, 3)
         End If
         If getoke(IGraph, vbTab, 2) = "0" OrElse getoke(IGraph, vbTab, 2) = "" OrElse Len(getoke(IGraph, vbTab, 2)) < 49 Then
-            Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
-            IGraph = getoke(IGraph, vbTab, 1) & vbTab & mrng & vbTab & getoke(IGraph, vbTab, 3)
+            Dim zeros As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
+            IGraph = getoke(IGraph, vbTab, 1) & vbTab & zeros & vbTab & getoke(IGraph, vbTab, 3)
         End If
         If getoke(IGraph, vbTab, 3) = "0" OrElse getoke(IGraph, vbTab, 3) = "" OrElse Len(getoke(IGraph, vbTab, 3)) < 49 Then
-            Dim mrng As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
-            IGraph = getoke(IGraph, vbTab, 1) & vbTab & getoke(IGraph, vbTab, 2) & vbTab & mrng
+            Dim zeros As String = 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0 & vbVerticalTab & 0
+            IGraph = getoke(IGraph, vbTab, 1) & vbTab & getoke(IGraph, vbTab, 2) & vbTab & zeros
         End If
 
 
@@ -595,19 +595,19 @@ nxt:
     ''' </summary>
     Function CheckSIDSetup(ByRef Confval As String)
 il1:
-        Dim con As String
+        Dim sid As String
         Dim x As Short
-        con = Replace(Rnd(1), ".", "")
+        sid = Replace(Rnd(1), ".", "")
         ' A number shown in exponent form would contain E, so it is redrawn.
-        If InStr(con, "E") Then GoTo il1
+        If InStr(sid, "E") Then GoTo il1
         For x = 1 To getoke(Confval, vbVerticalTab, 0)
             If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 2) = "L" Then
-                If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 9) <> con Then Continue For
+                If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 9) <> sid Then Continue For
                 GoTo il1
             End If
-            If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 11) = con Then GoTo il1
+            If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 11) = sid Then GoTo il1
         Next
-        Return con
+        Return sid
     End Function
     Function IsOdd(ByVal lngNumber As Integer) As Boolean
         IsOdd = IIf((lngNumber Mod 2 = 0), False, True)
@@ -615,7 +615,7 @@ il1:
 
     Function ValidIP(ByRef tbox As Object, ByRef KeyAscii As Short)
 
-        Dim partCount, blockCount As Object, Bob As String
+        Dim partCount, blockCount As Object, lastPart As String
         If KeyAscii = 8 Then 'pressed backspace
             ValidIP = True
             Exit Function
@@ -643,26 +643,26 @@ il1:
 
 
         If ValidateNumInput(KeyAscii) = False Then Return False
-        Bob = tbox.Text & (KeyAscii - 48)
-        Bob = getoke(Bob, ".", getoke(Bob, ".", 0))
+        lastPart = tbox.Text & (KeyAscii - 48)
+        lastPart = getoke(lastPart, ".", getoke(lastPart, ".", 0))
         partCount = getoke(tbox.Text, ".", 0)
-        ' Bob must be 1 to 254 when it is the first part or four parts exist, and 0 to 254
+        ' lastPart must be 1 to 254 when it is the first part or four parts exist, and 0 to 254
         ' otherwise.
         If partCount = 4 Then
-            If Bob < 255 And Bob > 0 Then
+            If lastPart < 255 And lastPart > 0 Then
                 ValidIP = True
             Else
                 ValidIP = False
             End If
         Else
             If InStr(tbox.Text, ".") Then
-                If Bob < 255 Then
+                If lastPart < 255 Then
                     ValidIP = True
                 Else
                     ValidIP = False
                 End If
             Else
-                If Bob < 255 And Bob > 0 Then
+                If lastPart < 255 And lastPart > 0 Then
                     ValidIP = True
                 Else
                     ValidIP = False
@@ -684,7 +684,7 @@ il1:
             DbType = "MSACCSESS"
 
         End If
-        Dim Maconat As String
+        Dim sqlDate As String
         btime = DateValue(Timevar)
         If Err.Number <> 0 Then
             Return ""
@@ -694,8 +694,8 @@ il1:
             If DbType = "MYSQL" Then
 
                 ' MySQL dates are built as year-month-day without zero padding.
-                Maconat = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(Timevar)
-                Return Maconat
+                sqlDate = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(Timevar)
+                Return sqlDate
 
             End If
             If DbType = "MSACCSESS" Then
@@ -704,25 +704,25 @@ il1:
         End If
         If timetype = 1 Then
             If DbType = "MYSQL" Then
-                Maconat = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(btime)
+                sqlDate = Year(btime) & "-" & Month(btime) & "-" & DateAndTime.Day(btime)
                 ' The AM/PM handling assumes the current culture prints times with an AM or PM
                 ' suffix. PM hours get 12 added, with 24 turned back to 12, and below this 12 AM
                 ' becomes 00.
                 If getoke(TimeValue(Timevar), " ", 2) = "PM" Then
                     btime = ACalc(getoke(TimeValue(Timevar), ":", 1), 12) & ":" & getoke(TimeValue(Timevar), ":", 2) & ":" & getoke(TimeValue(Timevar), ":", 3)
                     If getoke(btime, ":", 1) = "24" Then btime = reptoke(btime, ":", 1, "12")
-                    Cmbook = Maconat & " " & Replace(Replace(btime, "AM", ""), "PM", "")
+                    Cmbook = sqlDate & " " & Replace(Replace(btime, "AM", ""), "PM", "")
                 Else
-                    Cmbook = Maconat & " " & Replace(Replace(TimeValue(Timevar), "AM", ""), "PM", "")
+                    Cmbook = sqlDate & " " & Replace(Replace(TimeValue(Timevar), "AM", ""), "PM", "")
                     If getoke(TimeValue(Timevar), " ", 2) = "AM" And getoke(TimeValue(Timevar), ":", 1) = "12" Then
                         Cmbook = reptoke(CStr(Cmbook), " ", 2, reptoke(getoke(CStr(Cmbook), " ", 2), ":", 1, "00"))
                     End If
                 End If
 
             ElseIf DbType = "MSACCSESS" Then
-                Maconat = Today() & " " & Replace(Replace(TimeValue(Timevar), "AM", ""), "PM", "")
+                sqlDate = Today() & " " & Replace(Replace(TimeValue(Timevar), "AM", ""), "PM", "")
 
-                Return Maconat
+                Return sqlDate
             End If
         End If
     End Function
@@ -822,16 +822,16 @@ il1:
         End If
         On Error Resume Next
         Dim i As Integer = 0
-        Dim addd As String = ""
+        Dim programFiles As String = ""
         While Environ(i) <> ""
             If getoke(Environ(i), "=", 1) = "ProgramFiles" Then
-                addd = getoke(Environ(i), "=", 2)
+                programFiles = getoke(Environ(i), "=", 2)
             End If
             i = i + 1
         End While
         ' If Program Files (x86) exists on the ProgramFiles drive the result is x64, otherwise
         ' x32.
-        If Len(Dir(getoke(addd, ":", 1) & ":\Program Files (x86)", vbDirectory)) > 0 Then
+        If Len(Dir(getoke(programFiles, ":", 1) & ":\Program Files (x86)", vbDirectory)) > 0 Then
             checkBitInstalled = Bitversion.x64
             Bits = Bitversion.x64
         Else
