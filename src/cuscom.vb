@@ -89,15 +89,15 @@ Module cuscom
         End If
         Select Case TokeNUM
             Case 0
-GoTo a0
+GoTo countFields
             Case Else
-GoTo t0
+GoTo readField
         End Select
-a0:
+countFields:
         parts = Split(data, toke)
         getoke = Trim(UBound(parts) + 1)
         Exit Function
-t0:
+readField:
         ' The limit of TokeNUM + 2 splits only as far as needed, and later fields stay joined in
         ' the last element. Example: getoke("a,b,c", ",", 2) gives "b".
         parts = Split(data, toke, TokeNUM + 2, vbTextCompare)
@@ -105,7 +105,7 @@ t0:
         ' An index past the end fails silently and falls back to the count, so getoke("a,b,c",
         ' ",", 5) gives "3" rather than an error.
         If Err.Number <> 0 Then
-GoTo a0
+GoTo countFields
         End If
         Err.Clear()
     End Function
@@ -133,21 +133,21 @@ GoTo a0
 
         Select Case TokeNUM
             Case 0
-GoTo a0
+GoTo countFields
             Case Else
-GoTo t0
+GoTo readField
         End Select
-a0:
+countFields:
         parts = Split(data, toke)
         getoke2 = Trim(UBound(parts) + 1)
         Exit Function
-t0:
+readField:
         If new1 = True Then
             parts = Split(data, toke, TokeNUM + 2, vbTextCompare)
         End If
         getoke2 = parts(TokeNUM - 1)
         If Err.Number <> 0 Then
-            GoTo a0
+            GoTo countFields
         End If
         Err.Clear()
 
@@ -594,18 +594,18 @@ nxt:
     ''' field 9 of every "L" record and from field 11 of every other record.
     ''' </summary>
     Function CheckSIDSetup(ByRef Confval As String)
-il1:
+drawSid:
         Dim sid As String
         Dim x As Short
         sid = Replace(Rnd(1), ".", "")
         ' A number shown in exponent form would contain E, so it is redrawn.
-        If InStr(sid, "E") Then GoTo il1
+        If InStr(sid, "E") Then GoTo drawSid
         For x = 1 To getoke(Confval, vbVerticalTab, 0)
             If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 2) = "L" Then
                 If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 9) <> sid Then Continue For
-                GoTo il1
+                GoTo drawSid
             End If
-            If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 11) = sid Then GoTo il1
+            If getoke(getoke(Confval, vbVerticalTab, x), Chr(6), 11) = sid Then GoTo drawSid
         Next
         Return sid
     End Function
