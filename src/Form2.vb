@@ -5,8 +5,8 @@ Public Class Form2
     End Sub
 
     Private Sub Form2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles MyBase.KeyPress
-        ' KeyPreview routes Escape (27) here even while the text box has focus.
-        If e.KeyChar = ChrW(27) Then
+        ' KeyPreview routes Escape here even while the text box has focus.
+        If e.KeyChar = ChrW(Keys.Escape) Then
             ' Hiding, not closing, leaves this instance undisposed.
             Me.Hide()
         End If
