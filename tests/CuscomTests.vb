@@ -187,13 +187,18 @@ Public Class CuscomTests
 
     <Fact>
     Public Sub DatesAreWrittenForTheProvidersSql()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
-        Assert.Equal("2026-12-5", Cmbook("2026-12-05 15:45:00", 0, "MYSQL"))
-        Assert.Equal("2026-12-25 15:45:00", Cmbook("2026-12-25 15:45:00", 1, "Provider=MSDASQL.1;DSN=shop"))
-        Assert.Equal(Today(), Cmbook("2026-12-25 15:45:00", 0, "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=x"))
-        Assert.Equal(Today() & " 15:45:00", Cmbook("2026-12-25 15:45:00", 1, "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=x"))
-        Assert.Equal("", Cmbook("notadate", 0, "MYSQL"))
-        Assert.Null(Cmbook("2026-12-25 15:45:00", 1, "ORACLE"))
+        Try
+            Assert.Equal("2026-12-5", Cmbook("2026-12-05 15:45:00", 0, "MYSQL"))
+            Assert.Equal("2026-12-25 15:45:00", Cmbook("2026-12-25 15:45:00", 1, "Provider=MSDASQL.1;DSN=shop"))
+            Assert.Equal(Today(), Cmbook("2026-12-25 15:45:00", 0, "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=x"))
+            Assert.Equal(Today() & " 15:45:00", Cmbook("2026-12-25 15:45:00", 1, "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=x"))
+            Assert.Equal("", Cmbook("notadate", 0, "MYSQL"))
+            Assert.Null(Cmbook("2026-12-25 15:45:00", 1, "ORACLE"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>
